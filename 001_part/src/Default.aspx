@@ -1,0 +1,9 @@
+<%@ Page Inherits="_Default" %>
+<html>
+<body>
+    <form id="form1" runat="server">
+        <asp:HyperLink ID="HyperLink1" runat="server" NavigateUrl="Page.aspx">Page.aspx</asp:HyperLink>
+        <asp:HyperLink ID="HyperLink2" runat="server" NavigateUrl="Page1.aspx">Page1.aspx</asp:HyperLink>
+    </form>
+</body>
+</html>

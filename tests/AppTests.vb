@@ -1,0 +1,25 @@
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+' Requests go to the application that ./start.sh serves.
+Public Class AppTests
+    Private Shared Function Fetch(ByVal path As String, Optional ByVal cookies As CookieContainer = Nothing) As String
+        Dim request As HttpWebRequest = CType(WebRequest.Create("http://127.0.0.1:8080/" & path), HttpWebRequest)
+        request.CookieContainer = If(cookies, New CookieContainer)
+        Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
+            Return reader.ReadToEnd()
+        End Using
+    End Function
+
+    <Theory>
+    <InlineData("", "Page.aspx", "Page1.aspx")>
+    <InlineData("Page.aspx", "Default.aspx", "Page1.aspx")>
+    <InlineData("Page1.aspx", "Default.aspx", "Page.aspx")>
+    Public Sub EachPageLinksToTheTwoOthers(ByVal page As String, ByVal link1 As String, ByVal link2 As String)
+        Dim html As String = Fetch(page)
+        Assert.Matches("<form [^>]*id=""form1""", html)
+        Assert.Contains("<a id=""HyperLink1"" href=""" & link1 & """", html)
+        Assert.Contains("<a id=""HyperLink2"" href=""" & link2 & """", html)
+    End Sub
+End Class
