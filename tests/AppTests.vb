@@ -22,4 +22,28 @@ Public Class AppTests
         Assert.Contains("<a id=""HyperLink1"" href=""" & link1 & """", html)
         Assert.Contains("<a id=""HyperLink2"" href=""" & link2 & """", html)
     End Sub
+
+    <Fact>
+    Public Sub EveryResponseEndsWithTheTimingLine()
+        Assert.Matches("<b> From the Timing module; this request took \d\d:\d\d:\d\d\.\d+</b></br>$", Fetch("Page.aspx"))
+    End Sub
+End Class
+
+Public Class TimingModuleTests
+    Private Class SeededTimingModule
+        Inherits TimingModuleVB
+        Public Sub New(ByVal ParamArray ticks As Long())
+            For Each t As Long In ticks
+                _alRequestDurations.Add(TimeSpan.FromTicks(t))
+            Next
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub TheAverageIsRoundedToAWholeTick()
+        Dim m As New SeededTimingModule(10, 15)
+        Assert.Equal(12L, m.GetAverageLengthOfRequest().Ticks)
+        Assert.Equal(12L, m.GetAverageLengthOfRequest1().Ticks)
+        Assert.Equal(12L, CType(m, ITimerModule).GetAverageLengthOfRequest().Ticks)
+    End Sub
 End Class
