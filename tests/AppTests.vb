@@ -27,6 +27,14 @@ Public Class AppTests
     Public Sub EveryResponseEndsWithTheTimingLine()
         Assert.Matches("<b> From the Timing module; this request took \d\d:\d\d:\d\d\.\d+</b></br>$", Fetch("Page.aspx"))
     End Sub
+
+    <Fact>
+    Public Sub TheHandlerKeepsItsValueForOneSession()
+        Dim cookies As New CookieContainer
+        Assert.StartsWith("This was in session state: <b>", Fetch("HandlerWithSessionStateVB.ashx", cookies))
+        Assert.StartsWith("This was in session state: This goes in session state<b>", Fetch("HandlerWithSessionStateVB.ashx", cookies))
+        Assert.StartsWith("This was in session state: <b>", Fetch("HandlerWithSessionStateVB.ashx"))
+    End Sub
 End Class
 
 Public Class TimingModuleTests
