@@ -1,5 +1,4 @@
 Imports System.Net
-Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' Requests go to the application that ./start.sh serves.
