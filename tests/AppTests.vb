@@ -52,5 +52,8 @@ Public Class TimingModuleTests
         Assert.Equal(12L, m.GetAverageLengthOfRequest().Ticks)
         Assert.Equal(12L, m.GetAverageLengthOfRequest1().Ticks)
         Assert.Equal(12L, CType(m, ITimerModule).GetAverageLengthOfRequest().Ticks)
+        Dim empty As New SeededTimingModule()
+        Assert.Equal(TimeSpan.Zero, empty.GetAverageLengthOfRequest())
+        Assert.Equal(TimeSpan.Zero, CType(empty, ITimerModule).GetAverageLengthOfRequest())
     End Sub
 End Class

@@ -36,6 +36,7 @@ Public Class TimingModuleVB
         For Each tsReqDuration As TimeSpan In _alRequestDurations
             tsSum += tsReqDuration.Ticks
         Next
+        If _alRequestDurations.Count = 0 Then Return TimeSpan.Zero
         Dim tsAverageLength As Long = tsSum / _alRequestDurations.Count
         Dim tsAvgRequest As New TimeSpan(tsAverageLength)
         Return tsAvgRequest
@@ -47,6 +48,7 @@ Public Class TimingModuleVB
             Dim tsReqDuration As TimeSpan = CType(_alRequestDurations(i), TimeSpan)
             tsSum += tsReqDuration.Ticks
         Next
+        If _alRequestDurations.Count = 0 Then Return TimeSpan.Zero
         ' "/" divides as Double and the result is rounded to the nearest tick on conversion to
         ' Long: 10 and 15 ticks average 12.5, which rounds to even, giving 12.
         Dim tsAverageLength As Long = tsSum / _alRequestDurations.Count
