@@ -11,7 +11,6 @@ Public Class TimingModuleVB
     Public Sub Dispose() Implements IHttpModule.Dispose
     End Sub
     Private Sub OnBeginRequest(ByVal src As Object, ByVal e As EventArgs)
-        Dim app As HttpApplication = CType(src, HttpApplication)
         Dim dtBeginRequest As DateTime = DateTime.Now
         Dim CurrContext As HttpContext = HttpContext.Current
         ' HttpContext.Items lasts only for this request, so each request keeps its own start time
@@ -19,7 +18,6 @@ Public Class TimingModuleVB
         CurrContext.Items("dateTimeBeginRequest") = dtBeginRequest
     End Sub
     Private Sub OnEndRequest(ByVal src As Object, ByVal e As EventArgs)
-        Dim app As HttpApplication = CType(src, HttpApplication)
         Dim dtEndRequest As DateTime = DateTime.Now
         Dim CurrContext As HttpContext = HttpContext.Current
         Dim dtBeginRequest As DateTime = CType(CurrContext.Items("dateTimeBeginRequest"), DateTime)
@@ -38,8 +36,7 @@ Public Class TimingModuleVB
         Next
         If _alRequestDurations.Count = 0 Then Return TimeSpan.Zero
         Dim tsAverageLength As Long = tsSum / _alRequestDurations.Count
-        Dim tsAvgRequest As New TimeSpan(tsAverageLength)
-        Return tsAvgRequest
+        Return New TimeSpan(tsAverageLength)
     End Function
 
     Public Function GetAverageLengthOfRequest1() As TimeSpan
@@ -52,8 +49,7 @@ Public Class TimingModuleVB
         ' "/" divides as Double and the result is rounded to the nearest tick on conversion to
         ' Long: 10 and 15 ticks average 12.5, which rounds to even, giving 12.
         Dim tsAverageLength As Long = tsSum / _alRequestDurations.Count
-        Dim tsAvgRequest As New TimeSpan(tsAverageLength)
-        Return tsAvgRequest
+        Return New TimeSpan(tsAverageLength)
     End Function
 
     Private Function ITimerModule_GetAverageLengthOfRequest() As TimeSpan Implements ITimerModule.GetAverageLengthOfRequest
